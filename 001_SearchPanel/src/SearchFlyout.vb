@@ -268,6 +268,8 @@ Public Class SearchFlyout
     Dim rcollc As Criteria
     Dim rint As Integer
     PnlBack.Visible = True
+    ' The rows below are sized from Me.Width, so the search panel takes the width OnLayout gives it.
+    PnlSearch.Width = Me.Width - 12
 
     ' Tag marks the button whose criteria are on the panel. Rows are rebuilt only when it changes,
     ' so reopening the same kind keeps the typed text.

@@ -67,8 +67,6 @@ Partial Class FlyOutTest
         Me.SearchPanel.Location = New System.Drawing.Point(0, 0)
         Me.SearchPanel.Name = "SearchPanel"
         Me.SearchPanel.SearchRadioButtons.AddRange(New SearchPanel.SearchFlyout.SearchRadioButton() {Me.ByAll, Me.ByName, Me.ByZipCode, Me.ByAccountInfo, Me.ByLastPurchase})
-        Me.SearchPanel.SelectedIndex = 0
-        Me.SearchPanel.SelectedText = "All"
         Me.SearchPanel.Size = New System.Drawing.Size(384, 32)
         Me.SearchPanel.TabIndex = 0
         '

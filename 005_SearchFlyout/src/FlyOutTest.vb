@@ -69,7 +69,9 @@ Public Class FlyOutTest
     End Sub
 
     Private Sub InitForm()
-
+        ' Selecting here, once the buttons have their criteria and text, builds All's rows.
+        Me.SearchPanel.SelectedIndex = 0
+        Me.SearchPanel.SelectedText = "All"
     End Sub
 #End Region
 
