@@ -136,6 +136,10 @@ Class PayrollLoader
 
     Next idx
 
+    For idx = 0 To cmd.Parameters.Count - 1
+      Console.WriteLine("Param {0} value {1}", idx, cmd.Parameters(idx).Value)
+    Next idx
+
     ablock = ablock & " END;"
 
     cmd.CommandText = ablock
