@@ -397,9 +397,9 @@ Public Class SearchFlyout
     End Function
 
     Public Sub AddRange(ByVal value As SearchRadioButton())
-      ' InnerList skips OnValidate and OnInsert, so buttons added here are not type-checked,
-      ' restyled or put into the panel.
-      Me.InnerList.AddRange(value)
+      For Each rdo As SearchRadioButton In value
+        List.Add(rdo)
+      Next
     End Sub
 
     Public Function IndexOf(ByVal value As SearchRadioButton) As Integer

@@ -93,10 +93,13 @@ Public Class SearchFlyoutTests
   End Sub
 
   <Fact>
-  Public Sub AddAndRemovePutButtonsInAndOutAndOtherTypesAreRefused()
+  Public Sub AddAddRangeAndRemovePutButtonsInAndOutAndOtherTypesAreRefused()
     Assert.Same(Flyout, ByZip.Parent)
     ByZip.PerformClick()
     Assert.Equal(1, Flyout.CriteriaCount)
+    Dim ranged As New SearchPanel.SearchFlyout.SearchRadioButton
+    Flyout.SearchRadioButtons.AddRange({ranged})
+    Assert.Same(Flyout, ranged.Parent)
 
     Flyout.SearchRadioButtons.Remove(ByZip)
     Assert.Null(ByZip.Parent)
