@@ -10,7 +10,7 @@ Public Class SearchFlyout
   Private WithEvents PnlSearch As Panel 'Open to search
   Private Const margin As Integer = 6
 #Region "Original"
-  Private mAppearance As Appearance
+  Private mAppearance As Appearance = Appearance.Button
   Private mSearchRadioButtons As SearchRadioButtonCollection
   Private mButtonHeight As Integer = 32
   Private PnlBack As Panel
@@ -275,7 +275,11 @@ Public Class SearchFlyout
     ' so reopening the same kind keeps the typed text.
     If PnlSearch.Tag IsNot rdo Then
       PnlSearch.Tag = rdo
-      ' Clear also removes the Go button, so it is added back before the rows.
+      ' The old rows are disposed; Clear also removes the Go button, so it is added back before
+      ' the rows.
+      For i As Integer = PnlSearch.Controls.Count - 1 To 0 Step -1
+        If PnlSearch.Controls(i) IsNot BtnGo Then PnlSearch.Controls(i).Dispose()
+      Next
       PnlSearch.Controls.Clear()
       PnlSearch.Controls.Add(BtnGo)
 
@@ -317,7 +321,7 @@ Public Class SearchFlyout
     Else
       ' if we are using an existing search panel just use btn control
       '   bottom as active top value.
-      lin = BtnGo.Bottom + margin
+      lin = BtnGo.Bottom
     End If
 
     ' reset ui
@@ -350,8 +354,8 @@ Public Class SearchFlyout
       Sz = Me.Width \ cCount
 
       Dim ctrl As Control
-      ' Buttons are placed left to right in Controls order, which is the order they were added
-      ' through the collection.
+      ' Buttons are placed left to right in Controls order, which OnInsert keeps in the
+      ' collection's order.
       For Each ctrl In Controls
         If TypeOf ctrl Is SearchRadioButton Then
 
@@ -429,6 +433,7 @@ Public Class SearchFlyout
         ' Adding to the container's Controls raises OnControlAdded, which wires CheckedChanged and
         ' Click. A button that never reaches Controls does not open the panel.
         Me.Container.Controls.Add(CType(value, SearchRadioButton))
+        If index < Count Then Me.Container.Controls.SetChildIndex(CType(value, SearchRadioButton), Me.Container.Controls.GetChildIndex(List(index)))
       Else
         Throw New ArgumentException( _
   "value must be of type SearchRadioButton. dOOd", "value")
@@ -451,7 +456,9 @@ Public Class SearchFlyout
         ByVal oldValue As Object, ByVal newValue As Object)
       If TypeOf (newValue) Is SearchRadioButton AndAlso TypeOf (oldValue) Is SearchRadioButton Then
         MyBase.OnSet(index, oldValue, newValue)
-        Me.Container.Controls.Add(CType(newValue, SearchRadioButton))
+        ' The new button takes the old one's place on the control, restyled and wired.
+        OnInsert(index, newValue)
+        If newValue IsNot oldValue Then OnRemove(index, oldValue)
       Else
         Throw New ArgumentException( _
   "value must be of type SearchRadioButton. dOOd", "value")
