@@ -402,7 +402,7 @@ Public Class SearchFlyout
 
     Public Sub AddRange(ByVal value As SearchRadioButton())
       For Each rdo As SearchRadioButton In value
-        List.Add(rdo)
+        Add(rdo)
       Next
     End Sub
 
