@@ -42,7 +42,7 @@ Public Class SearchFlyout
     ' Starts empty; RollOutSearch sets the real height.
     PnlSearch.Height = 0
     PnlSearch.BackColor = SystemColors.Control
-    PnlBack.Controls.Add((PnlSearch))
+    PnlBack.Controls.Add(PnlSearch)
 
     ' create and position the actual go button itself
     BtnGo = New Button
@@ -262,11 +262,11 @@ Public Class SearchFlyout
 
   Private Sub RollOutSearch(ByVal rdo As SearchRadioButton)
     ' note: PnlSearch.Tag contains the radio button that created the panel
-    Dim lin As Integer = 6 'incrementing top position
-    Dim rg As Label 'caption label
-    Dim rtt As TextBox
-    Dim rcollc As Criteria
-    Dim rint As Integer
+    Dim lin As Integer = margin 'incrementing top position
+    Dim lbl As Label 'caption label
+    Dim txt As TextBox
+    Dim crit As Criteria
+    Dim txtLeft As Integer
     PnlBack.Visible = True
     ' The rows below are sized from Me.Width, so the search panel takes the width OnLayout gives it.
     PnlSearch.Width = Me.Width - 12
@@ -283,39 +283,39 @@ Public Class SearchFlyout
       PnlSearch.Controls.Clear()
       PnlSearch.Controls.Add(BtnGo)
 
-      For Each rcollc In rdo.CriteriaCollection
+      For Each crit In rdo.CriteriaCollection
         'FIRST TIME ONLY
         'construct the interface
-        rg = New Label
-        With rg
+        lbl = New Label
+        With lbl
           .Location = New Point(margin, lin)
-          .Text = rcollc.Caption
-          ' rint is the label's right edge; the textbox starts there.
-          rint = .Right
+          .Text = crit.Caption
+          ' txtLeft is the label's right edge; the textbox starts there.
+          txtLeft = .Right
         End With
-        Me.PnlSearch.Controls.Add(rg)
+        Me.PnlSearch.Controls.Add(lbl)
 
-        rtt = New TextBox
-        With rtt
-          .Location = New Point(rint, lin)
+        txt = New TextBox
+        With txt
+          .Location = New Point(txtLeft, lin)
           ' With a 400-wide control and a label ending at 106: 400 - 106 - 50 - 30 = 214, leaving
           ' room for the 50-wide Go button at 326.
-          .Width = Me.Width - rint - BtnGo.Width - 30
+          .Width = Me.Width - txtLeft - BtnGo.Width - 30
           .Anchor = AnchorStyles.Left + AnchorStyles.Right + AnchorStyles.Top
-          .Tag = rcollc
+          .Tag = crit
         End With
-        Me.PnlSearch.Controls.Add(rtt)
+        Me.PnlSearch.Controls.Add(txt)
 
-        rg.Height = rtt.Height
+        lbl.Height = txt.Height
         ' Rows stack by textbox height: starting at 6 with three 20-high boxes, lin ends at 66.
-        lin += rtt.Height
+        lin += txt.Height
       Next
       ' Keeps the Go button at least 24 high (30 - margin) even with one row or none.
       If lin < 30 Then lin = 30
-      ' rtt holds the last row's textbox. With no criteria it stays Nothing and the Go button
+      ' txt holds the last row's textbox. With no criteria it stays Nothing and the Go button
       ' keeps its old place and size.
-      If Not rtt Is Nothing Then
-        BtnGo.Location = New Point(rtt.Right + margin, margin)
+      If Not txt Is Nothing Then
+        BtnGo.Location = New Point(txt.Right + margin, margin)
         BtnGo.Height = lin - margin
       End If
     Else
