@@ -26,11 +26,11 @@ Public Class FlyOutTest
 #End Region
 
 #Region "Methods"
-    Private Sub RadioPanel1_GoSearch(ByVal sender As System.Object, _
+    Private Sub SearchPanel_GoSearch(ByVal sender As System.Object, _
         ByVal e As System.EventArgs) Handles SearchPanel.GoSearch
         Dim sb As New StringBuilder
         Dim Criteria As SearchPanel.SearchFlyout.Criteria
-        Dim firstcriteria As Boolean
+        Dim afterFirst As Boolean
         Dim RadioPanel As SearchPanel.SearchFlyout
         'This event is fired when the user clicks the Go Search button
         'In this method you should call your query or post a method to do the database search.
@@ -42,13 +42,13 @@ Public Class FlyOutTest
             ' With zero criteria the loop is skipped and the text ends as FindByAll().
             For i As Integer = 0 To RadioPanel.CriteriaCount - 1
                 Criteria = RadioPanel.GetCriteria(i)
-                ' firstcriteria starts False, so the comma goes only before the second and later
+                ' afterFirst starts False, so the comma goes only before the second and later
                 ' arguments. With criteria "Smith" and Int32 12345 the result is
                 ' FindByAll("Smith", CType("12345", Int32)).
-                If firstcriteria Then
+                If afterFirst Then
                     sb.Append(", ")
                 End If
-                firstcriteria = True
+                afterFirst = True
                 If Criteria.Type = TypeCode.String Then
                     sb.Append("""" & RadioPanel.GetCriteriaText(i) & """")
                 Else
@@ -62,7 +62,7 @@ Public Class FlyOutTest
         End If
     End Sub
 
-    Private Sub RadioPanel1_CancelSearch(ByVal sender As System.Object, _
+    Private Sub SearchPanel_CancelSearch(ByVal sender As System.Object, _
         ByVal e As System.EventArgs) Handles SearchPanel.CancelSearch
         'This event is fired when the use clicks the Cancel Search button
         MessageBox.Show("User cancelled search")
